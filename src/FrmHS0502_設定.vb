@@ -1,0 +1,4 @@
+' SKELETON (to be replaced)
+Public Class FrmHS0502_設定
+    Inherits Form
+End Class

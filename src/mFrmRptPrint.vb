@@ -1,0 +1,4 @@
+' SKELETON (to be replaced)
+Public Class mFrmRptPrint
+    Inherits Form
+End Class
