@@ -6,7 +6,7 @@ cd "$(dirname "$0")"
 
 export DEBIAN_FRONTEND=noninteractive
 apt-get update -qq
-apt-get install -y -qq mono-complete xvfb xauth xdotool postgresql cups printer-driver-cups-pdf \
+apt-get install -y -qq mono-complete xvfb xauth x11-utils xdotool postgresql cups printer-driver-cups-pdf \
     fonts-ipafont-gothic poppler-utils >/dev/null
 
 # PostgreSQL: the role and database named in src/INI/共通初期設定.xml

@@ -95,7 +95,32 @@ Public Class ClsCommDB
     '   書出しファイル選択（保存ダイアログ）
     '------------------------------------------------------------------------------------------------
     Public Sub pfcCSV_Write_Main()
-        mintCSV_Write_Status = 9
+        Try
+            Using dlg As New SaveFileDialog
+                dlg.Title = mstrCSV_Write_Title
+                dlg.InitialDirectory = mstrCSV_Write_Path
+                dlg.FileName = mstrCSV_Write_Name
+                dlg.Filter = mstrCSV_Write_Filter
+                dlg.OverwritePrompt = False
+                If dlg.ShowDialog() <> DialogResult.OK Then
+                    mintCSV_Write_Status = 1
+                    Exit Sub
+                End If
+                mstrCSV_Write_File_Name = dlg.FileName
+            End Using
+            If Not mstrCSV_Write_File_Name.ToUpper.EndsWith(mstrCSV_Write_Filter_Chk.ToUpper) Then
+                mstrCSV_Write_File_Name &= mstrCSV_Write_Filter_Chk
+            End If
+            mstrCSV_Write_Path = IO.Path.GetDirectoryName(mstrCSV_Write_File_Name)
+            ' 既存のファイルには書かない
+            If IO.File.Exists(mstrCSV_Write_File_Name) Then
+                mintCSV_Write_Status = 2
+            Else
+                mintCSV_Write_Status = 0
+            End If
+        Catch ex As Exception
+            mintCSV_Write_Status = 9
+        End Try
     End Sub
 
     '------------------------------------------------------------------------------------------------
@@ -103,7 +128,16 @@ Public Class ClsCommDB
     '   戻り値：True=正常、False=異常
     '------------------------------------------------------------------------------------------------
     Public Function pfcCSV_Write_Item(ByVal strPGMID As String, ByVal blnAppend As Boolean, ByVal strText As String) As Boolean
-        Return False
+        Try
+            Using sw As New IO.StreamWriter(mstrCSV_Write_File_Name, blnAppend, Shift_JIS)
+                sw.Write(strText.TrimEnd(ControlChars.Cr, ControlChars.Lf) & vbCrLf)
+            End Using
+            Return True
+        Catch ex As IO.IOException
+            Return False
+        Catch ex As UnauthorizedAccessException
+            Return False
+        End Try
     End Function
 
     '------------------------------------------------------------------------------------------------
