@@ -18,9 +18,11 @@ su postgres -c "psql -qtc \"SELECT 1 FROM pg_database WHERE datname='hs0502'\"" 
     su postgres -c "createdb -O hs0502 -E UTF8 -T template0 hs0502"
 PGPASSWORD=hs0502 PGOPTIONS="-c client_min_messages=warning" psql -q -h 127.0.0.1 -U hs0502 -d hs0502 -v ON_ERROR_STOP=1 -f src/HS0502.sql >/dev/null
 
-# CUPS: a cups-pdf queue as the default printer
+# CUPS: cups-pdf queues PDF (the default printer) and PDF2 (to choose in 設定)
 pgrep -x cupsd >/dev/null || cupsd
 until lpstat -r 2>/dev/null | grep -q "is running"; do sleep 1; done
-lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd
+for q in PDF PDF2; do
+    lpstat -p $q >/dev/null 2>&1 || lpadmin -p $q -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
+done
 lpadmin -d PDF
 lpoptions -d PDF >/dev/null
