@@ -101,6 +101,9 @@ Public Module TestHost
         AddHandler tmr.Tick, Sub()
                                  For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                      If f Is wf OrElse TypeOf f Is mFrmHS0502 OrElse Not f.Visible Then Continue For
+                                     ' 自分で閉じる画面（明細の読込、印刷・ＰＤＦの帳票）は待つ
+                                     If TypeOf f Is Frmモニター明細 AndAlso (onDialog Is Nothing OrElse Not onDialog(f)) Then Continue For
+                                     If TypeOf f Is mFrmRptPrint AndAlso gintPrintType <> 1 Then Continue For
                                      Try
                                          If onDialog Is Nothing OrElse Not onDialog(f) Then f.Close()
                                      Catch ex As Exception
@@ -138,11 +141,20 @@ Public Module TestHost
 
     ' 保存ダイアログならファイル名を入れて保存を押す
     Public Function SaveAs(ByVal f As Form, ByVal strFile As String) As Boolean
-        If f.Text <> "Save As" Then Return False
-        Dim cbo As Control = f.Controls.OfType(Of ComboBox).First(Function(c) c.Text.Contains("."))
-        cbo.Text = strFile
-        f.Controls.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
+        Dim btn As Button = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Save")
+        If btn Is Nothing Then Return False
+        f.Controls.OfType(Of ComboBox).First(Function(c) c.Text = gobjCommDB.mstrCSV_Write_Name).Text = strFile
+        btn.PerformClick()
         Return True
+    End Function
+
+    ' 帳票画面が作った帳票の Document
+    Public Function ReportDocument(ByVal f As Form) As DataDynamics.ActiveReports.Document
+        For Each fi As FieldInfo In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+            Dim rpt As DataDynamics.ActiveReports.ActiveReport = TryCast(fi.GetValue(f), DataDynamics.ActiveReports.ActiveReport)
+            If rpt IsNot Nothing Then Return rpt.Document
+        Next
+        Return Nothing
     End Function
 
     ' 作業画面のメッセージ行
