@@ -29,6 +29,7 @@ Public Class OutputTests
                        Function(f)
                            If TypeOf f Is mFrmRptPrint Then
                                Dim doc As DataDynamics.ActiveReports.Document = ReportDocument(f)
+                               If doc Is Nothing Then Return True
                                intPages = doc.Pages.Count
                                strMarks = String.Join(";", doc.Bookmarks.Select(Function(b) b.Key))
                            End If

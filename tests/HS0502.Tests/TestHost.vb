@@ -148,13 +148,9 @@ Public Module TestHost
         Return True
     End Function
 
-    ' 帳票画面が作った帳票の Document
+    ' 帳票画面のビューアーが表示している Document
     Public Function ReportDocument(ByVal f As Form) As DataDynamics.ActiveReports.Document
-        For Each fi As FieldInfo In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
-            Dim rpt As DataDynamics.ActiveReports.ActiveReport = TryCast(fi.GetValue(f), DataDynamics.ActiveReports.ActiveReport)
-            If rpt IsNot Nothing Then Return rpt.Document
-        Next
-        Return Nothing
+        Return f.Controls.OfType(Of DataDynamics.ActiveReports.Viewer).First().Document
     End Function
 
     ' 作業画面のメッセージ行
