@@ -1,4 +1,6 @@
-' SKELETON (to be replaced)
+'------------------------------------------------------------------------------------------------
+'   範囲入力テキストボックス（最大桁数は画面定義の NnsMaxByte を MaxLength へ）
+'------------------------------------------------------------------------------------------------
 Namespace NnsTextBox
     Public Class NnsTextBox
         Inherits System.Windows.Forms.TextBox

@@ -432,6 +432,7 @@ Partial Public Class mFrmHS0502
         gFrmプリント範囲.ShowDialog()
 
         ' 戻る場合はクローズのみ
+        Me.Enabled = True             'Mono は無効なフォームを閉じないため
         Me.Close()
         wf = Nothing
 
