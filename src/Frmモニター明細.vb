@@ -73,10 +73,14 @@ Public Class Frmモニター明細
         gblnCancel = True
     End Sub
 
-    Private Sub Frmモニター明細_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
-        Me.Refresh()
-        sub明細読込()
-        Me.Close()
+    ' 表示のたびに読む（Shown は初回しか起きない）
+    Private Sub Frmモニター明細_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
+        If Not Me.Visible Then Exit Sub
+        Me.BeginInvoke(New MethodInvoker(Sub()
+                                             Me.Refresh()
+                                             sub明細読込()
+                                             Me.Close()
+                                         End Sub))
     End Sub
 
     '------------------------------------------------------------------------------------------------

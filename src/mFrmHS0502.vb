@@ -214,6 +214,7 @@ Partial Public Class mFrmHS0502
 
         ' Xmlファイルの読込み
         Call subXml_画面定義_Read()
+        If Me.IsDisposed Then Exit Sub               '定義ファイルが読めず閉じた
         ' 日付管理クラス設定
         gobjSystm.subシステム_Clear_All()
         ' Only slot 0 is used. The company code is set as the key before fncシステム_get fills the
@@ -272,6 +273,7 @@ Partial Public Class mFrmHS0502
         ' form is the working screen.
         Dim wf As Frmプリント範囲.mFrmプリント範囲
 
+        If Me.IsDisposed Then Exit Sub               'Mono は Load で閉じても Shown を起こす
         '---------------------------------------------------------------------------------------------
         wf = gFrmプリント範囲
         ' イベント追加
@@ -486,6 +488,7 @@ Partial Public Class mFrmHS0502
                     End If
                 End With
                 sr.Close()  'ファイルを閉じる
+                Me.Enabled = True             'Mono は無効なフォームを閉じないため
                 Me.Close() 'フォームの終了
 
             End Try
