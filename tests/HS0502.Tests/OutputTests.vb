@@ -52,7 +52,7 @@ Public Class OutputTests
     <Fact>
     Public Sub F6_PrintsTheSlipsOnTheDefaultQueue()
         LoadSlipData()
-        Process.Start("lpoptions", "-d PDF").WaitForExit()
+        ResetDefaultPrinter()
         Dim strOut As String = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
         Dim intBefore As Integer = If(IO.Directory.Exists(strOut), IO.Directory.GetFiles(strOut).Length, 0)
         Dim strMsg As String = ""

@@ -14,7 +14,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub ShiftF5_ChosenPrinterIsSavedShownAndMadeDefault()
         Using New IniGuard()
-            Process.Start("lpoptions", "-d PDF").WaitForExit()
+            ResetDefaultPrinter()
             Dim strSeen As String = ""
             RunProgram(Sub(wf)
                            PressKey(wf, Keys.F5 Or Keys.Shift)
@@ -28,7 +28,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub ShiftF5_CancelChangesNothing()
         Using New IniGuard()
-            Process.Start("lpoptions", "-d PDF").WaitForExit()
+            ResetDefaultPrinter()
             RunProgram(Nothing)
             Dim strBefore As String = GetXml(DefFile, "Xmlプリンター")
             Dim strSeen As String = ""

@@ -28,7 +28,7 @@ Public Class StartTests
         Using New IniGuard()
             RunProgram(Nothing)
             SetXml(DefFile, "Xmlプリンター", "PDF2")
-            Process.Start("lpoptions", "-d PDF").WaitForExit()
+            ResetDefaultPrinter()
             Dim strDuring As String = ""
             RunProgram(Sub(wf) strDuring = DefaultPrinter() & "|" & wf.CntHP.mcntHP_NAME(11))
             Assert.Equal("PDF2|PDF2", strDuring)

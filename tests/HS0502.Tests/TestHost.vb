@@ -46,6 +46,13 @@ Public Module TestHost
         End Using
     End Sub
 
+    ' 既定のプリンターを PDF に戻す
+    Public Sub ResetDefaultPrinter()
+        Using p As Process = Process.Start(New ProcessStartInfo("lpoptions", "-d PDF") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            p.StandardOutput.ReadToEnd()
+        End Using
+    End Sub
+
     ' 既定のプリンター（lpstat -d）
     Public Function DefaultPrinter() As String
         Dim psi As New ProcessStartInfo("lpstat", "-d") With {.UseShellExecute = False, .RedirectStandardOutput = True}
