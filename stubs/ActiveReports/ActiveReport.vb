@@ -256,9 +256,12 @@ Namespace DataDynamics.ActiveReports
         Public ReadOnly Bookmarks As New List(Of KeyValuePair(Of String, Integer))   ' 見出し, ページ番号(0～)
 
         '----- 既定のプリンターへ印刷（ページの画像を用紙いっぱいに）
+        '      Mono は既定のプリンターを起動時に一度だけ読むので、いまの CUPS の既定（lpstat -d）を使う
         Public Sub Print()
             Dim i As Integer = 0
             Using pd As New PrintDocument
+                Dim strDefault As String = CupsDefault()
+                If strDefault <> "" Then pd.PrinterSettings.PrinterName = strDefault
                 pd.DefaultPageSettings.PaperSize = New PaperSize("A4", 827, 1169)     ' 1/100 inch
                 AddHandler pd.PrintPage, Sub(sender As Object, e As PrintPageEventArgs)
                                              Using bmp As Bitmap = Pages(i).ToBitmap(300)
@@ -270,6 +273,16 @@ Namespace DataDynamics.ActiveReports
                 pd.Print()
             End Using
         End Sub
+
+        Private Shared Function CupsDefault() As String
+            Dim psi As New Diagnostics.ProcessStartInfo("lpstat", "-d") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+            psi.EnvironmentVariables("LANG") = "C"
+            Using p As Diagnostics.Process = Diagnostics.Process.Start(psi)
+                Dim strOut As String = p.StandardOutput.ReadToEnd().Trim()
+                p.WaitForExit()
+                Return If(strOut.StartsWith("system default destination:"), strOut.Substring(strOut.IndexOf(":"c) + 1).Trim(), "")
+            End Using
+        End Function
     End Class
 
 End Namespace

@@ -1,6 +1,7 @@
 ' Stand-in for WMI (System.Management), which Mono does not implement: only the members the
 ' program calls. The printers are the CUPS queues Mono lists; "setdefaultprinter" runs
-' lpoptions -d NAME, which Mono's default printer follows.
+' lpoptions -d NAME. Mono reads its default printer once a process, so the report stand-in's
+' Print asks CUPS (lpstat -d) for the default of the moment.
 Imports System.Collections
 Imports System.Collections.Generic
 Imports System.Diagnostics

@@ -11,17 +11,35 @@ Public Class SettingsTests
         Return True
     End Function
 
+    ' 印刷の終わったジョブ（lpstat -W completed -o）のうち、その待ち行列のもの
+    Private Shared Function CompletedJobs(ByVal strQueue As String) As Integer
+        Dim psi As New ProcessStartInfo("lpstat", "-W completed -o") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(psi)
+            Return p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Count(Function(l) l.StartsWith(strQueue & "-"))
+        End Using
+    End Function
+
     <Fact>
-    Public Sub ShiftF5_ChosenPrinterIsSavedShownAndMadeDefault()
+    Public Sub ShiftF5_ChosenPrinterIsSavedShownMadeDefaultAndPrintedOn()
+        LoadSlipData()
         Using New IniGuard()
             ResetDefaultPrinter()
+            Dim intBefore As Integer = CompletedJobs("PDF2")
             Dim strSeen As String = ""
             RunProgram(Sub(wf)
                            PressKey(wf, Keys.F5 Or Keys.Shift)
                            strSeen = wf.CntHP.mcntHP_NAME(11) & "|" & DefaultPrinter()
+                           wf.txt日付From.Text = "2026/12/01"
+                           wf.txt日付To.Text = "2026/12/01"
+                           PressKey(wf, Keys.F6)
                        End Sub, Function(f) Choose(f, "PDF2", "OK"))
             Assert.Equal("PDF2|PDF2", strSeen)
             Assert.Equal("PDF2", GetXml(DefFile, "Xmlプリンター"))
+            For i As Integer = 1 To 60
+                If CompletedJobs("PDF2") > intBefore Then Exit For
+                Threading.Thread.Sleep(500)
+            Next
+            Assert.True(CompletedJobs("PDF2") > intBefore, "F6 did not print on PDF2")
         End Using
     End Sub
 
