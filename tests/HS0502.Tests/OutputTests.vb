@@ -3,13 +3,6 @@
 '------------------------------------------------------------------------------------------------
 Public Class OutputTests
 
-    Private Shared Sub SetRange(ByVal wf As Frmプリント範囲.mFrmプリント範囲, ByVal lngFrom As Long, ByVal lngTo As Long)
-        wf.txt日付From.Text = "2026/12/01"
-        wf.txt日付To.Text = "2026/12/01"
-        wf.txt得意先From.Text = CStr(lngFrom)
-        wf.txt得意先To.Text = CStr(lngTo)
-    End Sub
-
     Private Shared Function TempFile(ByVal strExt As String) As String
         Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "hs0502_out")
         IO.Directory.CreateDirectory(strDir)

@@ -29,8 +29,7 @@ Public Class SettingsTests
             RunProgram(Sub(wf)
                            PressKey(wf, Keys.F5 Or Keys.Shift)
                            strSeen = wf.CntHP.mcntHP_NAME(11) & "|" & DefaultPrinter()
-                           wf.txt日付From.Text = "2026/12/01"
-                           wf.txt日付To.Text = "2026/12/01"
+                           SetRange(wf, 1, 99999)
                            PressKey(wf, Keys.F6)
                        End Sub, Function(f) Choose(f, "PDF2", "OK"))
             Assert.Equal("PDF2|PDF2", strSeen)

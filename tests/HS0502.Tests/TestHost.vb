@@ -135,6 +135,14 @@ Public Module TestHost
         If err IsNot Nothing Then Throw New Exception("during the run", err)
     End Sub
 
+    ' 作業画面の範囲：テストデータの日付（2026/12/01）と顧客の範囲
+    Public Sub SetRange(ByVal wf As Frmプリント範囲.mFrmプリント範囲, ByVal lngFrom As Long, ByVal lngTo As Long)
+        wf.txt日付From.Text = "2026/12/01"
+        wf.txt日付To.Text = "2026/12/01"
+        wf.txt得意先From.Text = CStr(lngFrom)
+        wf.txt得意先To.Text = CStr(lngTo)
+    End Sub
+
     ' 作業画面のキー処理へキーを送る
     Public Sub PressKey(ByVal frm As Form, ByVal key As Keys)
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {New KeyEventArgs(key)})
