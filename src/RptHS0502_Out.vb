@@ -134,9 +134,9 @@ Public Class RptHS0502_Out
         Me.Fields.Item("SHIP").Value = "(船名)　  " & fncSHIP_Nm_Get(CInt(row.Item("SHIP")))          '船名
         Me.Fields.Item("SECTION").Value = "(部署名) " & fncSECTION_Nm_Get(CInt(row.Item("SECTION")))  '部署名
 
-        ' This is Integer arithmetic, so SHIP and SECTION must stay below 10000 and KAISYA above
-        ' 21 overflows. For example, KAISYA 3, SHIP 12 and SECTION 5 give 300120005.
-        Me.Fields.Item("CODE").Value = Format(CInt(row.Item("KAISYA")) * 100000000 + CInt(row.Item("SHIP")) * 10000 + CInt(row.Item("SECTION")), "#0") 'コード
+        ' This is Long arithmetic, and SHIP and SECTION must stay below 10000. For example,
+        ' KAISYA 3, SHIP 12 and SECTION 5 give 300120005.
+        Me.Fields.Item("CODE").Value = Format(CLng(row.Item("KAISYA")) * 100000000 + CInt(row.Item("SHIP")) * 10000 + CInt(row.Item("SECTION")), "#0") 'コード
 
         Me.Fields.Item("DENP").Value = Format(CInt(row.Item("DENP")), "#0")
         Me.Fields.Item("SUB").Value = Format(CInt(row.Item("SUB")), "0")                     '左コメント（項目固定）

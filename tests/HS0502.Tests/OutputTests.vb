@@ -31,6 +31,7 @@ Public Class OutputTests
         End Using
         Assert.Equal(3, intPages)
         Assert.Contains("(会社:10)海運商事 御中\(船名:20)(船名)　  第一丸\(部署:30)(部署名) 機関部\(顧客:100)佐藤花子 様", strMarks)
+        Assert.Contains("(会社:22)山田漁業 御中\(船名:21)", strMarks)
         ' 並び：会社・船名・部署・顧客の順、伝票 5001 の 10 行目から SUB 2
         Assert.Equal(14, gdtbMain.Rows.Count)
         Dim rows As DataRow() = gdtbMain.Rows.Cast(Of DataRow).ToArray()

@@ -65,8 +65,8 @@ Public Module TestHost
     Public Sub LoadSlipData()
         Sql("DELETE FROM T41_URIDENP; DELETE FROM M_SYSTEM; DELETE FROM M_KYAKU; DELETE FROM M_SKUBN; DELETE FROM M_SYOHN; DELETE FROM M_TENPO; DELETE FROM M_BUMON; DELETE FROM M_TANTO;" &
             "INSERT INTO M_SYSTEM VALUES (1, 4, 31, '東京都港区', '芝浦1-2-3', '株式会社テスト水産', '03-1234-5678');" &
-            "INSERT INTO M_SKUBN VALUES (1,1,10,'海運商事'),(1,2,20,'第一丸'),(1,3,30,'機関部'),(1,1,11,'山田漁業'),(1,2,21,'第二丸'),(1,3,31,'甲板部');" &
-            "INSERT INTO M_KYAKU VALUES (1,200,'鈴木一郎',11,21,31),(1,100,'佐藤花子',10,20,30);" &
+            "INSERT INTO M_SKUBN VALUES (1,1,10,'海運商事'),(1,2,20,'第一丸'),(1,3,30,'機関部'),(1,1,22,'山田漁業'),(1,2,21,'第二丸'),(1,3,31,'甲板部');" &
+            "INSERT INTO M_KYAKU VALUES (1,200,'鈴木一郎',22,21,31),(1,100,'佐藤花子',10,20,30);" &
             "INSERT INTO M_TENPO VALUES (1,1,'本店'),(1,2,'支店');" &
             "INSERT INTO M_BUMON VALUES (1,5,'鮮魚');" &
             "INSERT INTO M_TANTO VALUES (1,42,'山本');" &
@@ -107,6 +107,8 @@ Public Module TestHost
         Dim tmr As New Timer With {.Interval = 150}
         AddHandler tmr.Tick, Sub()
                                  For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                     ' 処理中の例外の後は、残った画面（無効のままの作業画面も）を閉じて終える
+                                     If err IsNot Nothing AndAlso Not TypeOf f Is mFrmHS0502 Then f.Enabled = True : f.Close() : Continue For
                                      If f Is wf OrElse TypeOf f Is mFrmHS0502 OrElse Not f.Visible Then Continue For
                                      ' 自分で閉じる画面（明細の読込、印刷・ＰＤＦの帳票）は待つ
                                      If TypeOf f Is Frmモニター明細 AndAlso (onDialog Is Nothing OrElse Not onDialog(f)) Then Continue For
