@@ -1677,6 +1677,7 @@ Partial Public Class mFrmHS0502
                     ' プリント範囲　設定
 
                     frm.ShowDialog()
+                    frm.Dispose()
                     frm = Nothing
                     .CntFP.cntsubFP_Disp(1)
 
@@ -1698,6 +1699,7 @@ Partial Public Class mFrmHS0502
                             gintPrintType = 1          '画面
 
                             wFrmRptPrint.ShowDialog()                 '==IN
+                            wFrmRptPrint.Dispose()
                             wFrmRptPrint = Nothing
                         End If
                     End If
@@ -1717,6 +1719,7 @@ Partial Public Class mFrmHS0502
                             gFrmプリント範囲.CntFP.Refresh() '2010/06/30
 
                             wFrmRptPrint.ShowDialog()          '==IN
+                            wFrmRptPrint.Dispose()
                             wFrmRptPrint = Nothing
                             With gobjCommDB                      'DBメッセージ取得
                                 If .FncGET_MSG(25, 25) = True Then
@@ -1742,6 +1745,7 @@ Partial Public Class mFrmHS0502
                             If intRC = 0 Then
                                 gintPrintType = 3          ' ＰＤＦ
                                 wFrmRptPrint.ShowDialog()                   '==IN
+                                wFrmRptPrint.Dispose()
                                 wFrmRptPrint = Nothing
                             End If
                         Else
@@ -2208,22 +2212,21 @@ Partial Public Class mFrmHS0502
     Private Sub sub伝票分割処理()
 
         Dim intCnt As Integer
-        Dim intDenp1 As Integer
-        Dim intDenp2 As Integer
+        Dim strDenp1 As String
+        Dim strDenp2 As String
         Dim intR As Integer
         Dim lngMEISAI_MAX As Integer
         Dim intI As Integer
         Dim dRow As DataRow
-        intDenp1 = 0
-        intDenp2 = 0
+        strDenp1 = ""
+        strDenp2 = ""
         lngMEISAI_MAX = gdtbMain.Rows.Count
         For intR = 0 To lngMEISAI_MAX - 1      ' 件数
             dRow = gdtbMain.Rows(intR)
-            intDenp1 = dRow("DENP")
-            ' A new slip starts only when DENP differs from the previous row's DENP. KYAKU, SDATE,
-            ' TENPO and REGNO are not compared, so adjacent rows that share a DENP value keep
-            ' counting as one run.
-            If intDenp1 = intDenp2 Then
+            ' A slip is the date, store, register and DENP of the report's HEAD_KEY, so a new slip
+            ' starts when any of them differs from the previous row.
+            strDenp1 = dRow("SDATE") & "," & dRow("TENPO") & "," & dRow("REGNO") & "," & dRow("DENP")
+            If strDenp1 = strDenp2 Then
                 intCnt = intCnt + 1
                 ' The tenth line of a run opens the next SUB and restarts the line count at 1.
                 If intCnt > 9 Then
@@ -2231,13 +2234,13 @@ Partial Public Class mFrmHS0502
                     intCnt = 1
                 End If
             Else
-                ' First line of a different DENP: both the page and the line count restart at 1.
+                ' First line of a different slip: both the page and the line count restart at 1.
                 intI = 1
                 intCnt = 1
             End If
             ' Replaces the SUB of 1 that subRowData_Syori gave every row.
             dRow("SUB") = intI
-            intDenp2 = intDenp1
+            strDenp2 = strDenp1
         Next
 
     End Sub
