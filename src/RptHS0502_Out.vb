@@ -73,7 +73,7 @@ Public Class RptHS0502_Out
 
         '帳票に出力する文字列を変数にセットする
         Me.Fields.Item("SYSADDR").Value = gstrSysADDR      '住所
-        Me.Fields.Item("SYSNM").Value = gstrSysNM         '光学
+        Me.Fields.Item("SYSNM").Value = gstrSysNM         '名称
         Me.Fields.Item("SYSTEL").Value = "Tel " + gstrSysTel        'Tel
         '2008/11/21 項目削除処理 ------------------------------------------------------------------------------------------------------------<<<<<
 
@@ -88,11 +88,8 @@ Public Class RptHS0502_Out
     End Sub
 
 
-    Private Sub RptMt0713_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData       'eArgsオブジェクトがデータを送る時に実行．データを送り終わると次のデータソースへ移る．
-        Dim mintLoop As Integer = 0
-        Dim sngKIN As Decimal = 0
-
-        Dim mdblTelPoint As Decimal
+    Private Sub RptHS0502_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData       'eArgsオブジェクトがデータを送る時に実行．データを送り終わると次のデータソースへ移る．
+        Dim decHEAD_KEY As Decimal = 0
 
 
         ' The fetch ends once every row counted at construction has been read; an empty table ends
@@ -116,12 +113,12 @@ Public Class RptHS0502_Out
 
         '----- キーセット -------------------------------------
         'KEY=SDATE* 10^18 + TENPO* 10^13 + REGNO* 10^9 + DENP* 100 + SUB
-        sngKIN = CDec(row.Item("SDATE")) * 1000000000000000000D + CDec(row.Item("TENPO")) * 10000000000000D + CDec(row.Item("REGNO")) * 1000000000D _
+        decHEAD_KEY = CDec(row.Item("SDATE")) * 1000000000000000000D + CDec(row.Item("TENPO")) * 10000000000000D + CDec(row.Item("REGNO")) * 1000000000D _
             + CDec(row.Item("DENP")) * 100 + CDec(row.Item("SUB"))
         ' The key only stays unique while SUB is below 100, DENP below 10^7, REGNO below 10^4 and
         ' TENPO below 10^5. For example, SDATE 1, TENPO 2, REGNO 3, DENP 4 and SUB 5 give
         ' 1000020003000000405.
-        Me.Fields("HEAD_KEY").Value = sngKIN         'キー
+        Me.Fields("HEAD_KEY").Value = decHEAD_KEY         'キー
         '------------------------------------------------------
 
         Me.Fields.Item("SDATE").Value = Format(CInt(row.Item("SDATE")) Mod 1000000, "000000") ''日付(入出荷日）
