@@ -394,12 +394,12 @@ Partial Public Class mFrmHS0502
         wf.CntFP.mcntFPstrB_NAME(17) = "設定"
         wf.CntFP.mcntFPcolBColor(17) = Color.LightGray
         wf.CntFP.mcntFPcolFColor(17) = Color.Black
-        Dim DloopInt As Integer
+        Dim intKey As Integer
         ' Copies the enable flags of keys 1 to 24. The assignments after cntsubFP_Disp then
         ' override 1, 3, 5 to 8, 12, 13 and 17. So F3, F13 and F17 end up enabled although their
         ' FUNC flags are False.
-        For DloopInt = 1 To 24
-            wf.Fkey(DloopInt) = wf.CntFP.mcntFPintF_FUNC(DloopInt)
+        For intKey = 1 To 24
+            wf.Fkey(intKey) = wf.CntFP.mcntFPintF_FUNC(intKey)
         Next
 
         wf.CntFP.cntsubFP_Disp(1)
@@ -1740,8 +1740,8 @@ Partial Public Class mFrmHS0502
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
                             ' The report opens for PDF only on status 0. Cancel, an existing file
-                            ' or an error leave just the message set in subPDFFile_Out.
-                            intRC = subPDFFile_Out()
+                            ' or an error leave just the message set in fncPDFFile_Out.
+                            intRC = fncPDFFile_Out()
                             If intRC = 0 Then
                                 gintPrintType = 3          ' ＰＤＦ
                                 wFrmRptPrint.ShowDialog()                   '==IN
@@ -1957,7 +1957,7 @@ Partial Public Class mFrmHS0502
     '   戻り値：書出しステータス
     '
     '------------------------------------------------------------------------------------------------
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
         Dim strFile_Name As String
         Dim intRC As Integer
         ' Reuses gobjCommDB's file dialog settings with a PDF title, filter and default name. The
@@ -2006,7 +2006,7 @@ Partial Public Class mFrmHS0502
         End If
 
         ' Returned so F7 opens the report only on status 0.
-        subPDFFile_Out = intRC
+        fncPDFFile_Out = intRC
     End Function
 #End Region
 
@@ -2023,8 +2023,8 @@ Partial Public Class mFrmHS0502
 
         Dim intS_YMDFrom As Integer         ' 日付From
         Dim intS_YMDTo As Integer           ' 日付To
-        Dim lngC_JNT As Long       ' 顧客コードFrom
-        Dim lngC_JNTTo As Long     ' 顧客コードTo
+        Dim lngKYAKUFrom As Long       ' 顧客コードFrom
+        Dim lngKYAKUTo As Long     ' 顧客コードTo
 
         Dim blnRC_FT As Boolean    'Funtion_Callの返り値
 
@@ -2038,8 +2038,8 @@ Partial Public Class mFrmHS0502
 
         ' The customer range boxes must hold digits. The implicit conversion to Long raises an
         ' exception on empty or non-numeric text.
-        lngC_JNT = gFrmプリント範囲.txt得意先From.Text
-        lngC_JNTTo = gFrmプリント範囲.txt得意先To.Text
+        lngKYAKUFrom = gFrmプリント範囲.txt得意先From.Text
+        lngKYAKUTo = gFrmプリント範囲.txt得意先To.Text
 
         '作成中の表示
         With gobjCommDB              'DBメッセージ取得  作成中
@@ -2084,8 +2084,8 @@ Partial Public Class mFrmHS0502
                 .gPara基本(1).lngFrom = intS_YMDFrom               ' 日付範囲・開始
                 .gPara基本(1).lngTo = intS_YMDTo               ' 日付範囲・終了
                 .gPara基本(12).blnWhereFlag = True                ' 顧客 検索条件
-                .gPara基本(12).lngFrom = lngC_JNT                ' 顧客コード
-                .gPara基本(12).lngTo = lngC_JNTTo                ' 顧客コード
+                .gPara基本(12).lngFrom = lngKYAKUFrom                ' 顧客コード
+                .gPara基本(12).lngTo = lngKYAKUTo                ' 顧客コード
                 ' Whatever these flags select, each result row must carry S_DATE, TENPO, KUBN,
                 ' REGNO, DENP, GYO, KYAKU, BUMON, JAN, KOSU, TAXKUBN, URKIN, URKEI, URKINS, URKEIS
                 ' and COLOR. Otherwise the reads in subRowData_Syori raise an exception.
