@@ -1135,7 +1135,6 @@ Partial Public Class mFrmHS0502
     '
     '------------------------------------------------------------------------------------------------
     Private Sub subＣＳＶ書出処理()
-        Dim strFile_Name As String
         Dim intRC As Integer
 
         With gobjCommDB                       'DBメッセージ取得
@@ -1164,7 +1163,6 @@ Partial Public Class mFrmHS0502
         '   ＣＳＶ書込み　メイン
         '----------------------------------------------------------------------------------------------------
         gobjCommDB.pfcCSV_Write_Main()
-        strFile_Name = gobjCommDB.mstrCSV_Write_File_Name                 'ファイル名称
         intRC = gobjCommDB.mintCSV_Write_Status                           'ファイル流出
 
         ' Status from pfcCSV_Write_Main: 0 file chosen, 1 cancelled, 2 duplicate, anything else an
@@ -1280,7 +1278,6 @@ Partial Public Class mFrmHS0502
     '
     '------------------------------------------------------------------------------------------------
     Private Function fncCSV_Write_Item() As Boolean
-        Dim intI As Integer
         Dim intROW As Integer
         Dim dROW1 As DataRow
 
@@ -1397,9 +1394,7 @@ Partial Public Class mFrmHS0502
     '   ロックのrowData To  dtbMain
     '------------------------------------------------------------------------------------------------
     Private Sub subRowData_Syori(ByVal intType As Integer, ByVal dROW As DataRow)
-        Dim strKEY1(1) As Object
         Dim dRowMain As DataRow
-        Dim blnRC_FC As Boolean      'Funtion_Callの返り値
 
         ' Maps one fetched line into gdtbMain and fills the product and customer names through the
         ' two caches.
@@ -1468,20 +1463,20 @@ Partial Public Class mFrmHS0502
                     gdtbKyaku_H.Rows.Add(drowH)
 
                     '販売
-                    row("KAISYA") = CInt(drowH("KAISYA"))
-                    row("SHIP") = CInt(drowH("SHIP"))
-                    row("SECTION") = CInt(drowH("SECTION"))
-                    row("KNAME") = CStr(drowH("NAME"))
+                    row("KAISYA") = drowH("KAISYA")
+                    row("SHIP") = drowH("SHIP")
+                    row("SECTION") = drowH("SECTION")
+                    row("KNAME") = drowH("NAME")
                 End If
             End With
 
         Else
             '設定
             '販売
-            row("KAISYA") = CInt(drowH("KAISYA"))
-            row("SHIP") = CInt(drowH("SHIP"))
-            row("SECTION") = CInt(drowH("SECTION"))
-            row("KNAME") = CStr(drowH("NAME"))
+            row("KAISYA") = drowH("KAISYA")
+            row("SHIP") = drowH("SHIP")
+            row("SECTION") = drowH("SECTION")
+            row("KNAME") = drowH("NAME")
         End If
     End Sub
 
@@ -1958,7 +1953,6 @@ Partial Public Class mFrmHS0502
     '
     '------------------------------------------------------------------------------------------------
     Private Function fncPDFFile_Out() As Integer
-        Dim strFile_Name As String
         Dim intRC As Integer
         ' Reuses gobjCommDB's file dialog settings with a PDF title, filter and default name. The
         ' start folder is always the PDF path.
@@ -1971,7 +1965,6 @@ Partial Public Class mFrmHS0502
         '   書込み　メイン
         '----------------------------------------------------------------------------------------------------
         gobjCommDB.pfcCSV_Write_Main()
-        strFile_Name = gobjCommDB.mstrCSV_Write_File_Name                 'ファイル名称
         intRC = gobjCommDB.mintCSV_Write_Status                           'ファイル流出
 
         If intRC = 0 Then                                                 ' 正常
@@ -2018,7 +2011,6 @@ Partial Public Class mFrmHS0502
     '   Main : システムのデータを取得する  
     '------------------------------------------------------------------------------------------------
     Private Function Fncデータ取得実行() As Boolean
-        Dim strSQL As String   'SQL
         Dim strOrder As String
 
         Dim intS_YMDFrom As Integer         ' 日付From
@@ -2026,7 +2018,6 @@ Partial Public Class mFrmHS0502
         Dim lngKYAKUFrom As Long       ' 顧客コードFrom
         Dim lngKYAKUTo As Long     ' 顧客コードTo
 
-        Dim blnRC_FT As Boolean    'Funtion_Callの返り値
 
         strOrder = "" _
         & " KAISYA , SHIP , SECTION , KYAKU , SDATE , TENPO , REGNO , DENP , GYO "
