@@ -432,6 +432,7 @@ Partial Public Class mFrmHS0502
         ' Closing this form afterwards runs FormClosed, which restores the printer and closes an
         ' owned connection.
         gFrmプリント範囲.ShowDialog()
+        gFrmプリント範囲.Dispose()
 
         ' 戻る場合はクローズのみ
         Me.Enabled = True             'Mono は無効なフォームを閉じないため

@@ -9,7 +9,9 @@ Public Class StartTests
             If IO.File.Exists(DefFile) Then IO.File.Delete(DefFile)
             SetXml(IniFile, "Xml担当者", "7")
             Dim strHead(11) As String, strBox As String = ""
+            Dim frmRange As Form = Nothing
             RunProgram(Sub(wf)
+                           frmRange = wf
                            Array.Copy(wf.CntHP.mcntHP_NAME, strHead, 12)
                            strBox = String.Join("|", wf.Text, wf.txt日付From.Text, wf.txt日付To.Text, wf.txt得意先From.Text, wf.txt得意先To.Text)
                        End Sub)
@@ -20,6 +22,8 @@ Public Class StartTests
             Assert.Equal({"1", "1", "00007"}, {strHead(4), strHead(6), strHead(8)})
             Assert.True(IO.File.Exists(DefFile))
             Assert.Equal("00007", GetXml(IniFile, "Xml担当者"))
+            ' 範囲の画面は終了時に破棄される（残るとメッセージの後始末で Mono が落ちる）
+            Assert.True(frmRange.IsDisposed)
         End Using
     End Sub
 
